@@ -10,10 +10,90 @@
     <link href="../jqueryui/css/cupertino/jquery-ui-1.10.0.custom.css" rel="stylesheet"
         type="text/css" />
     <link href="../CSS/jquery-DT-pagination.css" rel="stylesheet" type="text/css" />
+    <link href="../node_modules/jquery-ui/dist/themes/base/jquery-ui.min.css" rel="stylesheet" type="text/css" />
+    <script src="../node_modules/jquery/dist/jquery.min.js" type="text/javascript"></script>
+    <script src="../node_modules/jquery-ui/dist/jquery-ui.min.js" type="text/javascript"></script>
     <style type="text/css">
     </style>
 </head>
 <body>
+    <script type="text/javascript">
+        function Datepicker() {
+            $('#txtToDate').datepicker({ dateFormat: 'dd/mm/yy' });
+        }
+        function changeToPageLoadView() {
+            $('#btnLoad, #CancelButton').show();
+            $('.tableTrans, #btnAutoConsp, #btnSelect, #SaveButton, #BackButton').hide();
+        }
+        function ChagePageView() {
+            $('.tableTrans, #btnAutoConsp, #btnSelect, #BackButton').show();
+            $('#btnLoad, #SaveButton').hide();
+        }
+        function ShowError(kind, text) {
+            $(function () {
+                $('<div></div>').text(text).dialog({ title: kind, modal: true,
+                    buttons: { OK: function () { $(this).dialog('destroy').remove(); } } });
+            });
+        }
+        // A dialog is moved out of the UpdatePanel: drop the copy left by an earlier postback before opening the new one.
+        function openDialog(id, title, buttons) {
+            $('.ui-dialog #' + id).dialog('destroy').remove();
+            $('#' + id).dialog({ title: title, modal: true, width: '80%', buttons: buttons });
+        }
+        function SetDialog() {
+            openDialog('DivDialogOpen', 'Consumption Items', { Save: saveConsumption, Close: function () { $(this).dialog('close'); } });
+        }
+        function SetDialogOpen() {
+            openDialog('DivDialogConspOpen', 'Auto Consumption', { Close: function () { $(this).dialog('close'); } });
+        }
+        function pageMethod(name, data, done) {
+            $.ajax({ type: 'POST', url: 'ReagentConsumption.aspx/' + name, data: JSON.stringify(data),
+                contentType: 'application/json; charset=utf-8', dataType: 'json',
+                success: function (r) { done(r.d); },
+                error: function () { ShowError('Warning', 'Unable to process'); } });
+        }
+        function getConspItemDetails(row) {
+            $(row).attr('data-Select', '1').siblings().attr('data-Select', '0');
+            pageMethod('getItemDetails', { Code: $(row).find('#hdnItCode').val(), Qty: $.trim($(row).children().eq(2).text()),
+                OuCode: $('#hdnOutlet').val() }, function (rows) {
+                if (rows === 'NoData') {
+                    $('#tblItemDetail').html('');
+                    ShowError('Warning', 'No stock found for the item');
+                } else {
+                    $('#tblItemDetail').html(rows);
+                    $('#divDetl').show();
+                }
+            });
+        }
+        function saveConsumption() {
+            var data = [];
+            $('#tblItemDetail tr').each(function () {
+                var row = $(this);
+                if (!row.find('#chkActive').prop('checked')) return;
+                function val(id) { return row.find('#' + id).val(); }
+                data.push({ OuCode: $('#hdnOutlet').val(), ConspMHHospDate: $('#txtToDate').val(), ItCode: val('hdnConspItCode'),
+                    DocNo: val('hdnConspDocNo'), DocType: val('hdnConspDocType'), ItcSlno: val('hdnConspItcSlno'),
+                    Batch: $.trim(row.children().eq(4).text()), Expiry: $.trim(row.children().eq(5).text()),
+                    PurType: val('hdnConspPurType'), PRate: val('hdnConspPRate'), Strip: val('hdnConspStrip'), Pack: val('hdnConspPack'),
+                    Break: val('hdnConspBrk'), BrkQty: val('hdnConspBrkQty'), Qty: val('hdnConspQty') });
+            });
+            if (data.length === 0) { ShowError('Warning', 'Please select any batch'); return; }
+            pageMethod('InsertEntry', { Data: data }, function (result) {
+                if (result !== 'Success') { ShowError('Warning', 'Unable to save'); return; }
+                ShowError('Info', 'Data saved successfully');
+                pageMethod('GetLastConspDate', {}, function (dates) {
+                    $('#txtFromDate').val(dates.FrmDate);
+                    $('#txtToDate').val(dates.ToDate);
+                    $('#DivDialogOpen').dialog('close');
+                    // A postback of the new dates brings the server to the start view with them.
+                    $('#<%= MsgButton.ClientID %>').click();
+                });
+            });
+        }
+        $(document).on('click', '.chkMActive', function () {
+            $('.chkActive').prop('checked', this.checked);
+        });
+    </script>
     <form id="StoreRequisition" runat="server">
         <asp:ScriptManager ID="ScriptManager1" runat="server">
         </asp:ScriptManager>

@@ -779,7 +779,7 @@ Partial Public Class ReagentConsumption
                                 sInnerTable = sInnerTable + "<td style='text-align:right;padding:right:10px;'>" & FormatNumber(dBatchQty, 2) & "</td>"
                                 sInnerTable = sInnerTable + "</tr>"
 
-                                If dBatchQty > (0 & dtSearch.Rows.Count) = i Then
+                                If dBatchQty > 0 And dtSearch.Rows.Count = i Then
                                     sInnerMainTable = sInnerMainTable + sInnerTable
                                 End If
 
