@@ -4,7 +4,7 @@
 set -e
 cd "$(dirname "$0")"
 packages="mono-runtime mono-fastcgi-server4 nginx libmono-sqlite4.0-cil libsqlite3-0 sqlite3 libmono-system-web-extensions4.0-cil
-  libmono-system-web-services4.0-cil ca-certificates-mono curl npm"
+  libmono-system-web-services4.0-cil ca-certificates-mono curl"
 missing=$(for p in $packages; do dpkg -s "$p" >/dev/null 2>&1 || echo "$p"; done)
 if [ -n "$missing" ]; then
     apt-get update -q
