@@ -98,7 +98,7 @@ Namespace Cylaza.Mediware.CAS.Core
                             End If
                             Dim update As DbCommand = DataAccess.Command(connection,
                                 "UPDATE STOCK SET ITN_QTY = @qty, ITN_LOOSE = @loose WHERE IT_CODE = @it AND ITC_DOCNO = @docno AND ITC_DOCTYPE = @doctype AND ITC_SLNO = @slno AND OU_CODE = @ou",
-                                "@qty", qty, "@loose", loose, "@it", item.ReAgConspItCode, "@docno", item.ReAgConspDocNo, "@doctype", item.ReAgConspDocType, "@slno", item.ReAgConspItcSlno, "@ou", consumption.ReAgConspOuCode)
+                                New Object() {"@qty", qty, "@loose", loose}.Concat(batch).ToArray())
                             update.Transaction = transaction
                             update.ExecuteNonQuery()
                             Dim line As DbCommand = DataAccess.Command(connection,
