@@ -135,7 +135,15 @@ Public Class ItemBatches
     Public Sub SpreadsTheQuantityOverTheBatchesEarliestExpiryFirst()
         browser.SignIn()
         Dim rows As String = Regex.Unescape(browser.PageMethod("getItemDetails", "{""Code"":""IT1"",""Qty"":""4"",""OuCode"":""OU1""}"))
-        Assert.Matches("BT1.*id='hdnConspQty' runat='server' value='3'.*BT2.*id='hdnConspQty' runat='server' value='1'", rows)
+        Assert.Matches("BT1.*id='hdnConspQty' runat='server' value='3.0'.*BT2.*id='hdnConspQty' runat='server' value='1'", rows)
+    End Sub
+
+    <Fact>
+    Public Sub TakesTheWholeOfABatchWithTenLooseUnits()
+        browser.SignIn()
+        Browser.Sql("UPDATE STOCK SET ITN_QTY = 1, ITN_LOOSE = 10, ITN_BREAKQTY = 20 WHERE ITC_DOCNO = 'D1'")
+        Dim rows As String = Regex.Unescape(browser.PageMethod("getItemDetails", "{""Code"":""IT1"",""Qty"":""4"",""OuCode"":""OU1""}"))
+        Assert.Matches("BT1.*value='1\.10'.*BT2.*value='2\.5'", rows)
     End Sub
 
     <Fact>
@@ -190,6 +198,14 @@ Public Class AutoConsumption
         Assert.Equal(95.0, Browser.Sql("SELECT RC_TOTAMOUNT FROM REAGENT_CONSUMPTION"))
         Assert.DoesNotContain("tblConspItem", browser.Html)
         Assert.Equal(Browser.Day(0), browser.Field("txtFromDate"))
+    End Sub
+
+    <Fact>
+    Public Sub TakesTheWholeOfABatchWithTenLooseUnits()
+        Browser.Sql("UPDATE STOCK SET ITN_QTY = 1, ITN_LOOSE = 10, ITN_BREAKQTY = 20 WHERE ITC_DOCNO = 'D1'")
+        ProcessBills()
+        browser.PostBack("btnAutoConsp=Auto", {0, 1})
+        Assert.Equal("0,0|3,0|14,0", Stock())
     End Sub
 
     <Fact>

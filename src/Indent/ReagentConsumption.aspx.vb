@@ -312,6 +312,7 @@ Partial Public Class ReagentConsumption
 
 
         Catch ex As Exception
+            _genFun.AddToLogFile("Method : " + System.Reflection.MethodBase.GetCurrentMethod().Name + " , Exception: " + ex.Message + " Exception Path : " + HttpContext.Current.Request.RawUrl, ex, "", "")
             Return False
         End Try
     End Function
@@ -358,7 +359,7 @@ Partial Public Class ReagentConsumption
                     iCount = iCount + 1
                     iQty = IIf(IsDBNull(dtSearch.Rows(i)("ITN_QTY")), 0, dtSearch.Rows(i)("ITN_QTY"))
                     iLoose = IIf(IsDBNull(dtSearch.Rows(i)("ITN_LOOSE")), 0, dtSearch.Rows(i)("ITN_LOOSE"))
-                    dItemStock = CDbl(iQty & "." & iLoose)
+                    dItemStock = iQty + iLoose / Math.Max(CDbl(IIf(IsDBNull(dtSearch.Rows(i)("ITN_BREAKQTY")), 0, dtSearch.Rows(i)("ITN_BREAKQTY"))), 1)
 
                     If dItemStock <= dCurStock Then
                         sTable = sTable + "<tr>"
@@ -380,7 +381,7 @@ Partial Public Class ReagentConsumption
                         sTable = sTable + "<input type='hidden' id='hdnConspPack' runat='server' value='" & IIf(IsDBNull(dtSearch.Rows(i)("ITN_PACK")), 0, dtSearch.Rows(i)("ITN_PACK")) & "'>"
                         sTable = sTable + "<input type='hidden' id='hdnConspBrk' runat='server' value='" & IIf(IsDBNull(dtSearch.Rows(i)("ITC_BREAKABLE")), "N", dtSearch.Rows(i)("ITC_BREAKABLE")) & "'>"
                         sTable = sTable + "<input type='hidden' id='hdnConspBrkQty' runat='server' value='" & IIf(IsDBNull(dtSearch.Rows(i)("ITN_BREAKQTY")), 0, dtSearch.Rows(i)("ITN_BREAKQTY")) & "'>"
-                        sTable = sTable + "<input type='hidden' id='hdnConspQty' runat='server' value='" & dItemStock & "'>"
+                        sTable = sTable + "<input type='hidden' id='hdnConspQty' runat='server' value='" & iQty & "." & iLoose & "'>"
                         sTable = sTable + "</td>"
                         sTable = sTable + "</tr>"
                         dCurStock = dCurStock - dItemStock
@@ -416,6 +417,7 @@ Partial Public Class ReagentConsumption
             Return sTable
 
         Catch ex As Exception
+            _genFun.AddToLogFile("Method : " + System.Reflection.MethodBase.GetCurrentMethod().Name + " , Exception: " + ex.Message + " Exception Path : " + HttpContext.Current.Request.RawUrl, ex, "", "")
 
             Return Nothing
         End Try
@@ -539,6 +541,7 @@ Partial Public Class ReagentConsumption
                 sReturn = "Failure"
             End If
         Catch ex As Exception
+            _genFun.AddToLogFile("Method : " + System.Reflection.MethodBase.GetCurrentMethod().Name + " , Exception: " + ex.Message + " Exception Path : " + HttpContext.Current.Request.RawUrl, ex, "", "")
             Return Nothing
         End Try
         Return sReturn
@@ -723,7 +726,7 @@ Partial Public Class ReagentConsumption
                             For i As Integer = 0 To dtSearch.Rows.Count - 1
                                 iConsQty = IIf(IsDBNull(dtSearch.Rows(i)("ITN_QTY")), 0, Convert.ToInt32(dtSearch.Rows(i)("ITN_QTY")))
                                 iConsLoose = IIf(IsDBNull(dtSearch.Rows(i)("ITN_LOOSE")), 0, Convert.ToInt32(dtSearch.Rows(i)("ITN_LOOSE")))
-                                dBatchtStock = CDbl(iConsQty & "." & iConsLoose)
+                                dBatchtStock = CDbl(iConsQty) + CDbl(iConsLoose) / Math.Max(CDbl(IIf(IsDBNull(dtSearch.Rows(i)("ITN_BREAKQTY")), 0, dtSearch.Rows(i)("ITN_BREAKQTY"))), 1)
 
 
                                 If dBatchtStock > 0 Then
@@ -742,7 +745,7 @@ Partial Public Class ReagentConsumption
                                         aryDtlValues(10) = IIf(IsDBNull(dtSearch.Rows(i)("ITN_PACK")), 0, dtSearch.Rows(i)("ITN_PACK"))
                                         aryDtlValues(11) = IIf(IsDBNull(dtSearch.Rows(i)("ITC_BREAKABLE")), "N", dtSearch.Rows(i)("ITC_BREAKABLE"))
                                         aryDtlValues(12) = IIf(IsDBNull(dtSearch.Rows(i)("ITN_BREAKQTY")), 0, dtSearch.Rows(i)("ITN_BREAKQTY"))
-                                        aryDtlValues(13) = dBatchtStock
+                                        aryDtlValues(13) = iConsQty & "." & iConsLoose
                                         dtConsItem.Rows.Add(aryDtlValues)
                                         Array.Clear(aryDtlValues, 0, aryDtlValues.Length)
                                         dBatchQty = dBatchQty - dBatchtStock
