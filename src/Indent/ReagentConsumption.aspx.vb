@@ -636,19 +636,19 @@ Partial Public Class ReagentConsumption
 
         Dim oConsItemList As New List(Of ReagentItemConsumptionDto)
         Dim dtOutItem As DataTable
-        Dim dBatchtStock As Double
+        Dim dBatchStock As Double
         Dim dPRates As Double
         Dim sStrip As Double
         Dim sPack As Double
         Dim sBreak As String
         Dim sQty As String
-        Dim lastconsdateTime As DateTime
+        Dim sFromDate As DateTime
         Dim sPurType As String
         Dim aryDtlValues(13) As String
         Dim iCount As Integer
         Dim aryQty As String() = New String(14) {}
         Dim iProQty As Integer = 0
-        Dim dtLastItem As DateTime
+        Dim sToDate As DateTime
         Dim dBrkQty As Double
         'Convert date Format correctly
 
@@ -666,16 +666,16 @@ Partial Public Class ReagentConsumption
                 End If
             End If
 
-            If Not _genFun.ConvertToDate(txtFromDate.Value, lastconsdateTime, "dd/MM/yyyy") Then
-                Throw New Exception("Error in From Date" & txtFromDate.Value & lastconsdateTime)
-            ElseIf Not _genFun.ConvertToDate(txtToDate.Value, dtLastItem, "dd/MM/yyyy") Then
-                Throw New Exception("Error in To Date" & txtFromDate.Value & dtLastItem)
+            If Not _genFun.ConvertToDate(txtFromDate.Value, sFromDate, "dd/MM/yyyy") Then
+                Throw New Exception("Error in From Date" & txtFromDate.Value & sFromDate)
+            ElseIf Not _genFun.ConvertToDate(txtToDate.Value, sToDate, "dd/MM/yyyy") Then
+                Throw New Exception("Error in To Date" & txtFromDate.Value & sToDate)
             End If
-            If (DateDiff("d", lastconsdateTime, dtLastItem) < 0) Then
-                Throw New Exception("From Date cannot be greater than To Date" & lastconsdateTime & dtLastItem)
+            If (DateDiff("d", sFromDate, sToDate) < 0) Then
+                Throw New Exception("From Date cannot be greater than To Date" & sFromDate & sToDate)
             End If
-            oReagentconsumption.ReAgConspFromDate = lastconsdateTime
-            oReagentconsumption.ReAgConspToDate = dtLastItem
+            oReagentconsumption.ReAgConspFromDate = sFromDate
+            oReagentconsumption.ReAgConspToDate = sToDate
             dtConsItem.Columns.Add("Sl#")
             dtConsItem.Columns.Add("IT_CODE")
             dtConsItem.Columns.Add("ITC_BATCHNO")
@@ -726,11 +726,11 @@ Partial Public Class ReagentConsumption
                             For i As Integer = 0 To dtSearch.Rows.Count - 1
                                 iConsQty = IIf(IsDBNull(dtSearch.Rows(i)("ITN_QTY")), 0, Convert.ToInt32(dtSearch.Rows(i)("ITN_QTY")))
                                 iConsLoose = IIf(IsDBNull(dtSearch.Rows(i)("ITN_LOOSE")), 0, Convert.ToInt32(dtSearch.Rows(i)("ITN_LOOSE")))
-                                dBatchtStock = CDbl(iConsQty) + CDbl(iConsLoose) / Math.Max(CDbl(IIf(IsDBNull(dtSearch.Rows(i)("ITN_BREAKQTY")), 0, dtSearch.Rows(i)("ITN_BREAKQTY"))), 1)
+                                dBatchStock = CDbl(iConsQty) + CDbl(iConsLoose) / Math.Max(CDbl(IIf(IsDBNull(dtSearch.Rows(i)("ITN_BREAKQTY")), 0, dtSearch.Rows(i)("ITN_BREAKQTY"))), 1)
 
 
-                                If dBatchtStock > 0 Then
-                                    If dBatchtStock <= dBatchQty Then
+                                If dBatchStock > 0 Then
+                                    If dBatchStock <= dBatchQty Then
                                         iProQty = iProQty + 1
                                         aryDtlValues(0) = iProQty
                                         aryDtlValues(1) = IIf(IsDBNull(dtSearch.Rows(i)("IT_CODE")), "", dtSearch.Rows(i)("IT_CODE"))
@@ -748,7 +748,7 @@ Partial Public Class ReagentConsumption
                                         aryDtlValues(13) = iConsQty & "." & iConsLoose
                                         dtConsItem.Rows.Add(aryDtlValues)
                                         Array.Clear(aryDtlValues, 0, aryDtlValues.Length)
-                                        dBatchQty = dBatchQty - dBatchtStock
+                                        dBatchQty = dBatchQty - dBatchStock
 
 
                                     Else
@@ -769,7 +769,7 @@ Partial Public Class ReagentConsumption
                                         aryDtlValues(13) = dBatchQty
                                         dtConsItem.Rows.Add(aryDtlValues)
                                         Array.Clear(aryDtlValues, 0, aryDtlValues.Length)
-                                        dBatchQty = dBatchQty - dBatchtStock
+                                        dBatchQty = dBatchQty - dBatchStock
                                         Exit For
                                     End If
                                 End If
@@ -817,7 +817,7 @@ Partial Public Class ReagentConsumption
                     oReagentconsumption.ReAgConspUsCode = HttpContext.Current.Session("UserCode").ToString().Trim()
                     oReagentconsumption.ReAgConspHoCode = HttpContext.Current.Session("HoCode").ToString().Trim()
 
-                    oReagentconsumption.ReAgConspMHHospDate = dtLastItem
+                    oReagentconsumption.ReAgConspMHHospDate = sToDate
                     Dim oConsItem As New ReagentItemConsumptionDto
                     oConsItem.ReAgConspItCode = IIf(IsDBNull(dtConsItem.Rows(i)("IT_CODE").ToString().Trim()), "", dtConsItem.Rows(i)("IT_CODE").ToString().Trim())
                     oConsItem.ReAgConspDocNo = IIf(IsDBNull(dtConsItem.Rows(i)("ITC_DOCNO").ToString().Trim()), "", dtConsItem.Rows(i)("ITC_DOCNO").ToString().Trim())
