@@ -646,7 +646,7 @@ Partial Public Class ReagentConsumption
         Dim sPurType As String
         Dim aryDtlValues(13) As String
         Dim iCount As Integer
-        Dim aryQty As String() = New String(14) {}
+        Dim aryQty(14) As String
         Dim iProQty As Integer = 0
         Dim sToDate As DateTime
         Dim dBrkQty As Double
